@@ -1,12 +1,16 @@
 Public Class DialogMessageTests
 
+    ' Texts with the characters that XML must escape in an attribute value.
+    Private Const sText As String = "Pay ""now"" & <go>?"
+    Private Const sYes As String = "Yes & <ok>"
+
     ' Parses a request and returns its Data element after checking TerminalId and DisplayText.
     Private Shared Function ReadData(ByVal sXml As String) As XmlNode
         Dim oXmlDoc As New XmlDocument
         oXmlDoc.LoadXml(sXml)
         Dim oData As XmlNode = oXmlDoc("DialogRq")("Data")
         Assert.Equal("12", oData.Attributes("TerminalId").Value)
-        Assert.Equal("Pay now?", oData.Attributes("DisplayText").Value)
+        Assert.Equal(sText, oData.Attributes("DisplayText").Value)
         Return oData
     End Function
 
@@ -14,19 +18,19 @@ Public Class DialogMessageTests
         Dim oSelections As XmlNodeList = oData.SelectNodes("Selection")
         Assert.Equal(2, oSelections.Count)
         Assert.Equal("1", oSelections(0).Attributes("Id").Value)
-        Assert.Equal("Yes", oSelections(0).Attributes("Text").Value)
+        Assert.Equal(sYes, oSelections(0).Attributes("Text").Value)
         Assert.Equal("2", oSelections(1).Attributes("Id").Value)
         Assert.Equal("No", oSelections(1).Attributes("Text").Value)
     End Sub
 
     <Fact>
     Public Sub DialogSelectList_YesNo_BuildsTwoSelections()
-        AssertSelections(ReadData(DialogMessage.DialogSelectList_YesNo("Pay now?", 12, 1, "Yes", 2, "No")))
+        AssertSelections(ReadData(DialogMessage.DialogSelectList_YesNo(sText, 12, 1, sYes, 2, "No")))
     End Sub
 
     <Fact>
     Public Sub DialogInput_YesNo_BuildsInputBeforeSelections()
-        Dim oData As XmlNode = ReadData(DialogMessage.DialogInput_YesNo("Pay now?", 6, 12, 1, "Yes", 2, "No"))
+        Dim oData As XmlNode = ReadData(DialogMessage.DialogInput_YesNo(sText, 6, 12, 1, sYes, 2, "No"))
         Assert.Equal("Input", oData.FirstChild.Name)
         Assert.Equal("6", oData.FirstChild.Attributes("Length").Value)
         AssertSelections(oData)
@@ -34,7 +38,7 @@ Public Class DialogMessageTests
 
     <Fact>
     Public Sub DialogText_BuildsTextOnly()
-        Assert.False(ReadData(DialogMessage.DialogText("Pay now?", 12)).HasChildNodes)
+        Assert.False(ReadData(DialogMessage.DialogText(sText, 12)).HasChildNodes)
     End Sub
 
     <Fact>
