@@ -14,10 +14,10 @@ Public Class DialogMessage
         ' closing quote, so the pieces must stay in index order.
         sXml(0) = "<?xml version=""1.0"" encoding=""utf-8"" ?>" & vbCrLf & _
                      "<DialogRq>" & vbCrLf & _
-                     "	<Data CmdType=""A"" EventId=""308051"" TerminalId=""" & CStr(iMTMSID) & """ DisplayText=""" & Security.SecurityElement.Escape(sDisplayText) & """ Timeout=""60000"">" & vbCrLf & _
-                     "		<Selection Id=""" & CStr(iYes) & """ Text=""" & Security.SecurityElement.Escape(sYes)
+                     "	<Data CmdType=""A"" EventId=""308051"" TerminalId=""" & iMTMSID & """ DisplayText=""" & Security.SecurityElement.Escape(sDisplayText) & """ Timeout=""60000"">" & vbCrLf & _
+                     "		<Selection Id=""" & iYes & """ Text=""" & Security.SecurityElement.Escape(sYes)
         sXml(1) = """ />" & vbCrLf & _
-                  "		<Selection Id=""" & CStr(iNo) & """ Text=""" & Security.SecurityElement.Escape(sNo)
+                  "		<Selection Id=""" & iNo & """ Text=""" & Security.SecurityElement.Escape(sNo)
         sXml(2) = """ />" & vbCrLf & _
                   "	</Data>" & vbCrLf & _
                   "</DialogRq>"
@@ -30,12 +30,12 @@ Public Class DialogMessage
 
         sXml(0) = "<?xml version=""1.0"" encoding=""utf-8"" ?>" & vbCrLf & _
                      "<DialogRq>" & vbCrLf & _
-                     "	<Data CmdType=""A"" EventId=""308051"" TerminalId=""" & CStr(iMTMSID) & """ DisplayText=""" & Security.SecurityElement.Escape(sDisplayText) & """ Timeout=""60000"">" & vbCrLf & _
-                     "		<Input Length=""" & CStr(iLen)
+                     "	<Data CmdType=""A"" EventId=""308051"" TerminalId=""" & iMTMSID & """ DisplayText=""" & Security.SecurityElement.Escape(sDisplayText) & """ Timeout=""60000"">" & vbCrLf & _
+                     "		<Input Length=""" & iLen
         sXml(1) = """ />" & vbCrLf & _
-                  "		<Selection Id=""" & CStr(iYes) & """ Text=""" & Security.SecurityElement.Escape(sYes)
+                  "		<Selection Id=""" & iYes & """ Text=""" & Security.SecurityElement.Escape(sYes)
         sXml(2) = """ />" & vbCrLf & _
-                  "		<Selection Id=""" & CStr(iNo) & """ Text=""" & Security.SecurityElement.Escape(sNo)
+                  "		<Selection Id=""" & iNo & """ Text=""" & Security.SecurityElement.Escape(sNo)
         sXml(3) = """ />" & vbCrLf & _
                   "	</Data>" & vbCrLf & _
                   "</DialogRq>"
@@ -48,7 +48,7 @@ Public Class DialogMessage
 
         sXml(0) = "<?xml version=""1.0"" encoding=""utf-8"" ?>" & vbCrLf & _
                      "<DialogRq>" & vbCrLf & _
-                     "	<Data CmdType=""A"" EventId=""308051"" TerminalId=""" & CStr(iMTMSID) & """ DisplayText=""" & Security.SecurityElement.Escape(sDisplayText) & """ Timeout=""60000"">" & vbCrLf
+                     "	<Data CmdType=""A"" EventId=""308051"" TerminalId=""" & iMTMSID & """ DisplayText=""" & Security.SecurityElement.Escape(sDisplayText) & """ Timeout=""60000"">" & vbCrLf
 
         sXml(1) = "	</Data>" & vbCrLf & _
                   "</DialogRq>"
